@@ -155,7 +155,7 @@ Public Class Launch
 
     Private Shared Function SimulateConnection() As BExSAPConnection
         Dim r As BExSAPConnection
-        Dim dest As New SAP.Connector.Destination
+        Dim dest As New Global.SAP.Connector.Destination
         dest.SAPSystemName = "NFS"
         dest.MsgServerHost = "msghost01.example"
         dest.LogonGroup = "PUBLIC"

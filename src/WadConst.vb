@@ -1,0 +1,5 @@
+Namespace Global.com.sap.bi.et.wad.wadconst
+    Public Class Resources
+        Public Const TimeStampFile As String = "MetadataTimeStamp.txt"
+    End Class
+End Namespace
