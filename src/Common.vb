@@ -1,33 +1,32 @@
 Namespace Global.com.sap.bi.et.common
     Public Class Log
-        Public Enum Level
+        Enum Level
             [Error] = TraceLevel.Error
             Info = TraceLevel.Info
         End Enum
 
-        Public Class Trace
-            Public Shared Sub Exception(ex As System.Exception, where As String)
+        Class Trace
+            Shared Sub Exception(ex As System.Exception, where As String)
                 Push(Level.Error, where & ": " & ex.ToString, Nothing)
             End Sub
         End Class
 
-        Public Shared Sub OpenTrace(app As String)
+        Shared Sub OpenTrace(app As String)
             BExTrace.GetTraceFileName = IO.Path.Combine(BExFileServices.GetTraceDir(), app & Now.ToString("_yyyyMMdd_HHmmss_fff") & ".trc")
-            IO.File.Create(BExTrace.GetTraceFileName).Close()
         End Sub
 
-        Public Shared Sub Push(text As String)
+        Shared Sub Push(text As String)
             Push(Level.Info, text, Nothing)
         End Sub
 
-        Public Shared Sub Push(lvl As Level, text As String, data As Object)
+        Shared Sub Push(lvl As Level, text As String, data As Object)
             If lvl <= BExTrace.TrcApp.Level Then IO.File.AppendAllText(BExTrace.GetTraceFileName, Now.ToString("HH:mm:ss ") & text & " " & data & vbLf)
         End Sub
     End Class
 
     Public Class BExTrace
         Public Shared TrcApp As New TraceSwitch("WAD", "")
-        Public Shared Property GetTraceFileName As String
+        Shared Property GetTraceFileName As String
     End Class
 
     Public Class BExFileServices
@@ -41,31 +40,31 @@ Namespace Global.com.sap.bi.et.common
             Next
         End Sub
 
-        Public Shared Function ResolveFilename(name As String) As String
+        Shared Function ResolveFilename(name As String) As String
             Return IO.Path.Combine(Folder("WAD"), name)
         End Function
 
-        Public Shared Function GetTraceDir() As String
+        Shared Function GetTraceDir() As String
             Return Folder("Trace")
         End Function
 
-        Public Shared Sub CleanUpTraceDirectory()
+        Shared Sub CleanUpTraceDirectory()
             Clean(GetTraceDir(), BExTrace.GetTraceFileName)
         End Sub
 
-        Public Shared Sub CleanUpScratchDirectory()
+        Shared Sub CleanUpScratchDirectory()
             Clean(Folder("Scratch"), Nothing)
         End Sub
     End Class
 
     Public Class BExRegistryServices
-        Public Shared Function RegistryGet(app As String, name As String, def As String) As String
+        Shared Function RegistryGet(app As String, name As String, def As String) As String
             Return If(Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\Software\BEx\" & app, name, def), def)
         End Function
     End Class
 
     Public Class Handlers
-        Public Shared Sub RegisterUnhandledExceptionsHandlers()
+        Shared Sub RegisterUnhandledExceptionsHandlers()
             AddHandler Application.ThreadException, Sub(s, e) Report(e.Exception)
             AddHandler AppDomain.CurrentDomain.UnhandledException, Sub(s, e) Report(e.ExceptionObject)
         End Sub
@@ -82,11 +81,11 @@ Namespace Global.com.sap.bi.et.common.BExMsg
         Shared Info As String()
         Public Shared DisplayToolInfo, DisplaySecondLink As Boolean
 
-        Public Shared Sub Init(title As String, traceFile As String, traceDir As String, toolInfo As String)
+        Shared Sub Init(title As String, traceFile As String, traceDir As String, toolInfo As String)
             Info = {title, traceFile, traceDir, toolInfo}
         End Sub
 
-        Public Shared Sub Show(ex As Exception)
+        Shared Sub Show(ex As Exception)
             MessageBox.Show(ex.Message & vbLf & "Trace: " & Info(1) & If(DisplaySecondLink, vbLf & Info(2), "") & If(DisplayToolInfo, vbLf & Info(3), ""), Info(0))
         End Sub
     End Class
@@ -98,8 +97,8 @@ Namespace Global.com.sap.bi.et.common.appl
     End Enum
 
     Public Class PubSettings
-        Public Class AppSettings
-            Public Shared TraceLevel As TraceLevel = TraceLevel.Info
+        Class AppSettings
+            Public Shared TraceLevel As TraceLevel
             Public Shared CleanUpTrace, CleanUpScratch As Boolean
         End Class
     End Class
@@ -109,14 +108,13 @@ Namespace Global.com.sap.bi.et.common.BExControls
     Public Class BExSplashScreen
         Shared Splash As Form
 
-        Public Shared Sub ShowSplashScreen(app As appl.BExApps, info As FileVersionInfo, text As String)
-            Splash = New Form With {.Text = app.ToString & " " & info.FileVersion, .StartPosition = FormStartPosition.CenterScreen}
-            Splash.Controls.Add(New Label With {.Text = Splash.Text & vbLf & text, .Dock = DockStyle.Fill})
+        Shared Sub ShowSplashScreen(app As appl.BExApps, info As FileVersionInfo, text As String)
+            Splash = New Form With {.Text = Trim(app.ToString & " " & info.FileVersion & " " & text), .StartPosition = FormStartPosition.CenterScreen}
             Splash.Show()
             Splash.Refresh()
         End Sub
 
-        Public Shared Sub HideSplashScreen()
+        Shared Sub HideSplashScreen()
             Splash.Close()
         End Sub
     End Class

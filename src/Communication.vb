@@ -1,13 +1,12 @@
 Namespace Global.com.sap.bi.et.Communication
     Public Class BExSAPConnection
-        Public Structure MEMBERS
+        Structure MEMBERS
             Public WAD_START_AUTH, SERVER_VERSION As String
         End Structure
 
-        Public Destination As Global.SAP.Connector.Destination
-        Public SystemProperties As MEMBERS
+        Public Destination As Global.SAP.Connector.Destination, SystemProperties As MEMBERS
 
-        Public Function BWSystem() As String
+        Function BWSystem() As String
             Return Destination.SAPSystemName
         End Function
     End Class
@@ -15,20 +14,20 @@ Namespace Global.com.sap.bi.et.Communication
     Public Class CommunicationFactory
         Public Shared SAPConnection As BExSAPConnection
 
-        Public Shared Function Connected() As Boolean
+        Shared Function Connected() As Boolean
             Return SAPConnection IsNot Nothing
         End Function
 
-        Public Shared Sub PrepareWAD()
+        Shared Sub PrepareWAD()
             SAPConnection = Nothing
         End Sub
 
-        Public Shared Function SimulateSystem(dest As Global.SAP.Connector.Destination, props As BExSAPConnection.MEMBERS) As BExSAPConnection
+        Shared Function SimulateSystem(dest As Global.SAP.Connector.Destination, props As BExSAPConnection.MEMBERS) As BExSAPConnection
             SAPConnection = New BExSAPConnection With {.Destination = dest, .SystemProperties = props}
             Return SAPConnection
         End Function
 
-        Public Shared Sub Logon(dest As Global.SAP.Connector.Destination)
+        Shared Sub Logon(dest As Global.SAP.Connector.Destination)
             Call New Global.SAP.Connector.SAPConnection(dest).Open()
             SimulateSystem(dest, Nothing)
         End Sub

@@ -1,6 +1,6 @@
 Namespace Global.com.sap.bi.et.wad.man
     Public Class WADConnectionManager
-        Public Shared Function AssureLoggedOn() As Boolean
+        Shared Function AssureLoggedOn() As Boolean
             Dim dest As New Global.SAP.Connector.Destination
             Dim dialog As New Form With {.Text = "Logon"}
             dialog.Controls.Add(New PropertyGrid With {.SelectedObject = dest, .Dock = DockStyle.Fill})
@@ -10,7 +10,7 @@ Namespace Global.com.sap.bi.et.wad.man
                 Try
                     CommunicationFactory.Logon(dest)
                 Catch ex As Exception
-                    MessageBox.Show(ex.Message, dialog.Text)
+                    MessageBox.Show(ex.Message)
                 End Try
             Loop
             Return True
@@ -18,7 +18,7 @@ Namespace Global.com.sap.bi.et.wad.man
     End Class
 
     Public Class WADExtendedSettings
-        Public Shared Sub InitSettings()
+        Shared Sub InitSettings()
             appl.PubSettings.AppSettings.TraceLevel = [Enum].Parse(GetType(TraceLevel), BExRegistryServices.RegistryGet("WAD", "TraceLevel", "Info"), True)
             appl.PubSettings.AppSettings.CleanUpTrace = BExRegistryServices.RegistryGet("WAD", "CleanUpTrace", "NO") = "YES"
             appl.PubSettings.AppSettings.CleanUpScratch = BExRegistryServices.RegistryGet("WAD", "CleanUpScratch", "NO") = "YES"

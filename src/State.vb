@@ -1,7 +1,7 @@
 Public Class State
     Public Shared MainWindow As WADfrmMainWindow
 
-    Public Shared Sub Initialize(window As WADfrmMainWindow)
+    Shared Sub Initialize(window As WADfrmMainWindow)
         MainWindow = window
     End Sub
 End Class

@@ -2,8 +2,7 @@ Public Class WADfrmMainWindow
     Inherits Form
     Public AppTerminated As Boolean
 
-    Protected Overrides Sub OnFormClosed(e As FormClosedEventArgs)
+    Private Sub Terminate() Handles Me.FormClosed
         AppTerminated = True
-        MyBase.OnFormClosed(e)
     End Sub
 End Class

@@ -1,23 +1,23 @@
-' Stand-in for the SAP connector library and the system it logs on to: no server is reached.
+' Stand-in for the SAP.Connector library and the system it logs on to.
 Namespace Global.SAP.Connector
     Public Class Destination
-        Public Property SAPSystemName As String
-        Public Property MsgServerHost As String
-        Public Property LogonGroup As String
-        Public Property Client As Integer
-        Public Property Username As String
-        <ComponentModel.PasswordPropertyText(True)> Public Property Password As String
-        Public Property Language As String
+        Property SAPSystemName As String
+        Property MsgServerHost As String
+        Property LogonGroup As String
+        Property Client As Integer
+        Property Username As String
+        <ComponentModel.PasswordPropertyText(True)> Property Password As String
+        Property Language As String
     End Class
 
     Public Class SAPConnection
         ReadOnly Dest As Destination
 
-        Public Sub New(destination As Destination)
+        Sub New(destination As Destination)
             Dest = destination
         End Sub
 
-        Public Sub Open()
+        Sub Open()
             If Dest.SAPSystemName = "" OrElse Dest.Username = "" OrElse Dest.Password = "" Then Throw New Exception("Logon needs a system, a user and a password")
         End Sub
     End Class

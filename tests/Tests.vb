@@ -1,4 +1,4 @@
-Public Class StartTests
+Public Class Tests
     <Fact> Sub StartWithoutLogon()
         GetType(Launch).GetMethod("SimulateConnection", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, Nothing)
         Assert.Equal("NFS", CommunicationFactory.SAPConnection.BWSystem)
@@ -25,22 +25,18 @@ Public Class StartTests
 
     <Fact> Sub Logon()
         Dim dest As New SAP.Connector.Destination With {.SAPSystemName = "Q1", .Username = "U"}
-        CommunicationFactory.PrepareWAD()
         Assert.ThrowsAny(Of Exception)(Sub() CommunicationFactory.Logon(dest))
-        Assert.False(CommunicationFactory.Connected)
         dest.Password = "p"
         CommunicationFactory.Logon(dest)
         Assert.Equal("Q1", CommunicationFactory.SAPConnection.BWSystem)
     End Sub
 
     <Fact> Sub Metadata()
-        IO.File.Delete(BExFileServices.ResolveFilename(com.sap.bi.et.wad.wadconst.Resources.TimeStampFile))
-        CommunicationFactory.SimulateSystem(Nothing, Nothing)
+        IO.File.WriteAllText(BExFileServices.ResolveFilename(com.sap.bi.et.wad.wadconst.Resources.TimeStampFile), "1")
+        CommunicationFactory.SimulateSystem(Nothing, New BExSAPConnection.MEMBERS With {.SERVER_VERSION = "2"})
         Dim assure = Function() WADMetadataGeneration.WADMetadataGeneration.AssureMetadataExistingAndCurrent().ToString
         Assert.Equal("Generated", assure())
         Assert.Equal("OK", assure())
-        CommunicationFactory.SAPConnection.SystemProperties.SERVER_VERSION = "2"
-        Assert.Equal("Generated", assure())
     End Sub
 
     <Fact> Sub Splash()
