@@ -13,6 +13,7 @@ Namespace Global.com.sap.bi.et.common
 
         Shared Sub OpenTrace(app As String)
             BExTrace.GetTraceFileName = IO.Path.Combine(BExFileServices.GetTraceDir(), app & Now.ToString("_yyyyMMdd_HHmmss_fff") & ".trc")
+            IO.File.Create(BExTrace.GetTraceFileName).Close()
         End Sub
 
         Shared Sub Push(text As String)
@@ -25,7 +26,7 @@ Namespace Global.com.sap.bi.et.common
     End Class
 
     Public Class BExTrace
-        Public Shared TrcApp As New TraceSwitch("WAD", "")
+        Public Shared TrcApp As New TraceSwitch("WAD", "", "Info")
         Shared Property GetTraceFileName As String
     End Class
 

@@ -50,7 +50,6 @@ Public Class Tests
         BExMsg.BExAssertMessagePopup.Init("BEx", "", "", "")
         Handlers.RegisterUnhandledExceptionsHandlers()
         Log.OpenTrace("T")
-        BExTrace.TrcApp.Level = TraceLevel.Error
         Dim title = ""
         Dim t As New Timer With {.Enabled = True}
         AddHandler t.Tick, Sub() title = Application.OpenForms(0).Text
