@@ -31,11 +31,11 @@ Namespace Global.com.sap.bi.et.common
     End Class
 
     Public Class BExFileServices
-        Shared Function Folder(name As String) As String
+        Private Shared Function Folder(name As String) As String
             Return IO.Directory.CreateDirectory(IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "BEx", name)).FullName
         End Function
 
-        Shared Sub Clean(dir As String, keep As String)
+        Private Shared Sub Clean(dir As String, keep As String)
             For Each f In IO.Directory.GetFiles(dir)
                 If f <> keep Then IO.File.Delete(f)
             Next
@@ -70,7 +70,7 @@ Namespace Global.com.sap.bi.et.common
             AddHandler AppDomain.CurrentDomain.UnhandledException, Sub(s, e) Report(e.ExceptionObject)
         End Sub
 
-        Shared Sub Report(ex As Exception)
+        Private Shared Sub Report(ex As Exception)
             Log.Trace.Exception(ex, "unhandled")
             BExMsg.BExAssertMessagePopup.Show(ex)
         End Sub
