@@ -110,7 +110,7 @@ Namespace Global.com.sap.bi.et.common.BExControls
         Shared Splash As Form
 
         Shared Sub ShowSplashScreen(app As appl.BExApps, info As FileVersionInfo, text As String)
-            Splash = New Form With {.Text = Trim(app.ToString & " " & info.FileVersion & " " & text), .StartPosition = FormStartPosition.CenterScreen}
+            Splash = New Form With {.Text = Trim(app.ToString & " " & info?.FileVersion & " " & text), .StartPosition = FormStartPosition.CenterScreen}
             Splash.Show()
             Splash.Refresh()
         End Sub

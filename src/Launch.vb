@@ -45,7 +45,7 @@ Public Class Launch
 
         End Try
 
-        BExMsg.BExAssertMessagePopup.Init("BEx Web Application Designer", BExTrace.GetTraceFileName, BExFileServices.GetTraceDir(), "WAD revision " & appVersionInfo.FileVersion)
+        BExMsg.BExAssertMessagePopup.Init("BEx Web Application Designer", BExTrace.GetTraceFileName, BExFileServices.GetTraceDir(), "WAD revision " & revision)
         BExMsg.BExAssertMessagePopup.DisplayToolInfo = True
 
         Handlers.RegisterUnhandledExceptionsHandlers()
@@ -60,7 +60,7 @@ Public Class Launch
             BExMsg.BExAssertMessagePopup.DisplaySecondLink = False
         End If
 
-        Log.Push(Log.Level.Info, "Info: Web Application Designer Start. Revision: " & appVersionInfo.FileVersion, Nothing)
+        Log.Push(Log.Level.Info, "Info: Web Application Designer Start. Revision: " & revision, Nothing)
 
         Try
             CommunicationFactory.PrepareWAD()
@@ -119,9 +119,10 @@ Public Class Launch
             Log.Push("Post Init Settings")
 
         Catch ex As Exception
-            ' Startup errors are only traced. Execution still reaches the window block, whose own
-            ' handler logs the failure if wadMainWindow was never created.
+            ' A failed startup step is traced and shown, and the program ends.
             Log.Trace.Exception(ex, "startup")
+            BExMsg.BExAssertMessagePopup.Show(ex)
+            Exit Sub
         End Try
 
         Try
