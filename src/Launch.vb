@@ -155,7 +155,6 @@ Public Class Launch
     End Sub
 
     Private Shared Function SimulateConnection() As BExSAPConnection
-        Dim r As BExSAPConnection
         Dim dest As New Global.SAP.Connector.Destination
         dest.SAPSystemName = "NFS"
         dest.MsgServerHost = "msghost01.example"
@@ -169,9 +168,7 @@ Public Class Launch
         sysProps.WAD_START_AUTH = "X"
         sysProps.SERVER_VERSION = "40A00"
 
-        r = CommunicationFactory.SimulateSystem(dest, sysProps)
-
-        Return r
+        Return CommunicationFactory.SimulateSystem(dest, sysProps)
     End Function
 
 
