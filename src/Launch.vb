@@ -111,8 +111,6 @@ Public Class Launch
                 BExSplashScreen.ShowSplashScreen(BExApps.WAD, appVersionInfo, "")
             End If
 
-            Dim strLogFileName As String = BExTrace.GetTraceFileName
-
             If PubSettings.AppSettings.CleanUpTrace Then BExFileServices.CleanUpTraceDirectory()
             If PubSettings.AppSettings.CleanUpScratch Then BExFileServices.CleanUpScratchDirectory()
 
